@@ -955,8 +955,8 @@ LogErr:
 
 #Region "Settings.ini"
     Private Sub SettingsiniToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsiniToolStripMenuItem.Click
-        If System.IO.File.Exists("settings.ini") = True Then
-            System.Diagnostics.Process.Start("settings.ini")
+        If System.IO.File.Exists(FILE_PARAMETERS) = True Then
+            System.Diagnostics.Process.Start(FILE_PARAMETERS)
         Else
             MsgBox("There is no Settings.ini Present in Folder")
         End If
@@ -966,7 +966,7 @@ LogErr:
 #Region "Delta Download "
     Private Sub DeltaDownloadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeltaDownloadToolStripMenuItem.Click
         lFile.WriteInFile(lLogFile, "Delta Download At   -----     " & Date.Now.ToString & vbCrLf)
-        fileupdate()
+        lFile.deltafileupdate()
         Process.Start(Application.ExecutablePath)
         Application.Exit()
     End Sub

@@ -80,7 +80,7 @@ Public Class ProxySettings
         Dim str() As String
         Do While reader.Peek() > -1
             strLine = reader.ReadLine()
-            str = strLine.Split("=")
+            str = Split(strLine, "=", 2)
             _dt.Rows.Add(New Object() {str(0), str(1)})
         Loop
         reader.Dispose()
