@@ -32,10 +32,6 @@ Public Class Workspace
         Loop
         Return pUntil()
     End Function
-
-    Public Shared Function Label(pForm As Form, pName As String) As Control
-        Return pForm.Controls(pName)
-    End Function
 End Class
 
 ''' <summary>
@@ -75,11 +71,17 @@ Public Class FakeServer
 End Class
 
 Public Module Program
-    ''' <summary>Shows the main form and has the server accept its login with a 7000 reply.</summary>
-    Public Function LoggedIn(pServer As FakeServer) As BBSIML
+    ''' <summary>Shows the main form, which connects, and has the server accept its connection.</summary>
+    Public Function Connected(pServer As FakeServer) As BBSIML
         Dim lForm As New BBSIML
         lForm.Show()
         pServer.Accept()
+        Return lForm
+    End Function
+
+    ''' <summary>As Connected, and the server answers the login with a 7000 reply.</summary>
+    Public Function LoggedIn(pServer As FakeServer) As BBSIML
+        Dim lForm = Connected(pServer)
         pServer.Writer.WriteLine("7000LOGIN OK")
         Assert.True(Workspace.Pump(Function() lForm.Controls("lbl_RemoteStatus").Text = "REMOTE SERVER STATUS : LOGIN OK"))
         Return lForm

@@ -47,9 +47,7 @@ Public Class TradeTests
     Public Sub RefusedLoginShowsRedStatusAndClosesTheConnection()
         Dim lServer As New FakeServer
         Dim lSpace As New Workspace("REMOTESERVERPORT=" & lServer.Port)
-        Dim lForm As New BBSIML
-        lForm.Show()
-        lServer.Accept()
+        Dim lForm = Connected(lServer)
         lServer.Writer.WriteLine("7001INVALID LOGIN")
         Dim lStatus = lForm.Controls("lbl_RemoteStatus")
         Assert.True(Workspace.Pump(Function() lStatus.Text = "REMOTE SERVER STATUS : INVALID LOGIN"))
@@ -61,9 +59,7 @@ Public Class TradeTests
     Public Sub LongMemberIdAndEncryptedPasswordGoDecodedIntoTheLoginLine()
         Dim lServer As New FakeServer
         Dim lSpace As New Workspace("REMOTESERVERPORT=" & lServer.Port, "MEMBERID=123456789", "EncryptPassword=Y", "PASSWORD=ZK]]:;")
-        Dim lForm As New BBSIML
-        lForm.Show()
-        lServer.Accept()
+        Connected(lServer)
         Assert.Equal("1900      123456789           USER01         BBS01     PASS01  00:00:00Y TM1.3  ", lServer.Login)
     End Sub
 
