@@ -177,16 +177,17 @@ Public Class BBSIML
         Dim s As Net.Sockets.Socket = Nothing
         Try
             'We use the HttpWebRequest object for issuing a HTTP CONNECT-Statement to the proxy:
-            Dim httpRequest As HttpWebRequest = WebRequest.Create(ProxySettings.decrypts(lFile.lRemotewebadd, 28))
+            Dim httpRequest As HttpWebRequest = WebRequest.Create(ProxySettings.decrypts(lFile.lRemotewebadd, Len(lFile.lRemotewebadd)))
             Dim Domainname As String
-            Domainname = ProxySettings.decrypts(lFile.ReadParameters("proxyserverAndPort"), 28)
+            Domainname = lFile.ReadParameters("proxyserverAndPort")
+            Domainname = ProxySettings.decrypts(Domainname, Len(Domainname))
             Domainname = Domainname.Substring(0, Domainname.Length - 1)
             Dim green = New WebProxy(Domainname)
             httpRequest.Proxy = green
             httpRequest.Timeout = 360000
             httpRequest.ReadWriteTimeout = 360000
             httpRequest.Method = "CONNECT"
-            Dim creds = New NetworkCredential(ProxySettings.decrypts(lFile.lProxyuname, 28), ProxySettings.decrypts(lFile.lProxypass, 28), ProxySettings.decrypts(lFile.lDomain, 28))
+            Dim creds = New NetworkCredential(ProxySettings.decrypts(lFile.lProxyuname, Len(lFile.lProxyuname)), ProxySettings.decrypts(lFile.lProxypass, Len(lFile.lProxypass)), ProxySettings.decrypts(lFile.lDomain, Len(lFile.lDomain)))
             green.Credentials = creds
             'and get the network stream
             Dim res = httpRequest.GetResponse()
@@ -223,7 +224,7 @@ Public Class BBSIML
                 End Using
             End If
             Dim znResult As New TcpClient
-            znResult.Client = s
+            If s IsNot Nothing Then znResult.Client = s
             Return znResult
         End Try
     End Function
@@ -327,6 +328,8 @@ Public Class BBSIML
                 End If
 
             Catch ex As Exception
+                ' After StopAllActivity (a CLS broadcast) closed the connection, the loop ends as its condition says
+                If Not lStopRemote Then Exit While
                 Try
                     StopAllActivity(44, ex.ToString)
                     Do While count <= 15
@@ -364,10 +367,10 @@ Public Class BBSIML
                 gMessageList.Clear()
             End SyncLock
             FileWrite(lERROR, pErrorStage & pExMessage.ToString, 0)
-            lTCPClientRemote = New Net.Sockets.TcpClient
-            If lTCPClientRemote.Connected Then
+            If lTCPClientRemote IsNot Nothing AndAlso lTCPClientRemote.Connected Then
                 lTCPClientRemote.Close()
             End If
+            lTCPClientRemote = New Net.Sockets.TcpClient
 
             If pmsgShow = 1 Then
                 UpdateStatusMess("Disconnected from Remote Machine" & vbCrLf & "Check the Connectivity And Restart OTD Exe", "2", "U")
@@ -541,7 +544,7 @@ Public Class BBSIML
 
             FileWrite(lLOG, lClientMessage.ToString, 2)
             Dim lMessage As String = lRemoteReadStream.ReadLine.ToString()
-            FileWrite(lLOG, lClientMessage.ToString, 3)
+            FileWrite(lLOG, lMessage, 3)
             If lMessage.Substring(0, 4) = "7000" Then
                 UpdateStatusMess(lMessage.Substring(4, lMessage.Length - 4), "1", "U")
             Else
@@ -550,7 +553,7 @@ Public Class BBSIML
             End If
         Catch ex As Exception
             FileWrite(lERROR, ex.Message.ToString, 0)
-
+            Return False
         End Try
         Return True
     End Function
@@ -571,10 +574,10 @@ Public Class BBSIML
         End If
         lDisplayMess = lDisplayMess & lNetWorkID.PadRight(5, " ") & "1.3  "
         lRemoteWriteStream.WriteLine(lDisplayMess)
-        lDisplayMess = ""
-        lRemoteWriteStream.Close()
         lRemoteWriteStream.Flush()
+        lRemoteWriteStream.Close()
         FileWrite(lLOG, lDisplayMess, 2)
+        lDisplayMess = ""
 
     End Sub
     Function decrypts(ByVal mystring, ByVal MyMax) As String
@@ -584,7 +587,7 @@ Public Class BBSIML
         Dim newchar As Integer
         Dim newstring As String
 
-        For lIndex = 1 To 30
+        For lIndex = 1 To MyMax
             Chars = Mid(CStr(mystring), lIndex, 1)
             newchar = Asc(Chars)
             newchar = newchar - 10
@@ -981,8 +984,8 @@ LogErr:
         dt.Columns.Add(dc)
         While filereader.Peek > -1
             linedata = filereader.ReadLine()
-            data = linedata.Split("=")
-            dt.Rows.Add(New Object() {data(0), data(1)})
+            data = Split(linedata, "=", 2)
+            dt.Rows.Add(New Object() {data(0), If(data.Length > 1, data(1), Nothing)})
 
         End While
         filereader.Dispose()
@@ -993,7 +996,7 @@ LogErr:
             If dt.Rows(i).Item(1).ToString.Trim.ToUpper = "N" AndAlso dt.Rows(i).Item(0).ToString = "ALLOWDOWNLOAD" Then
                 filewriter.WriteLine(dt.Rows(i).Item(0).ToString & "=Y")
             Else
-                filewriter.WriteLine(dt.Rows(i).Item(0).ToString & "=" & dt.Rows(i).Item(1).ToString)
+                filewriter.WriteLine(dt.Rows(i).Item(0).ToString & If(dt.Rows(i).IsNull(1), "", "=" & dt.Rows(i).Item(1).ToString))
 
             End If
 

@@ -80,7 +80,7 @@ Public Class File
             Dim lFStream As FileStream
             Dim lSReader As StreamReader
 
-            lFStream = System.IO.File.Open(pFName, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
+            lFStream = System.IO.File.Open(pFName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             lSReader = New StreamReader(lFStream)
 
             lSReader.Close()
@@ -181,6 +181,7 @@ Public Class File
 
         Try
             lStreamReader = New StreamReader(FILE_PARAMETERS)
+            lStreamReader.Close()
 
         Catch ex As Exception
         End Try
@@ -188,9 +189,8 @@ Public Class File
     End Sub
 
     ''' <summary>
-    ''' Rewrites the whole settings file and turns ALLOWDOWNLOAD=Y into N. Every line must contain
-    ''' "=". Otherwise the row add throws before the file is reopened, and the file is left as it
-    ''' was.
+    ''' Rewrites the whole settings file and turns ALLOWDOWNLOAD=Y into N. A line without "=" is
+    ''' written back as it was.
     ''' </summary>
     Public Sub fileupdate()
         Dim lStreamReader1 As StreamReader
@@ -209,7 +209,7 @@ Public Class File
         Do While lStreamReader1.Peek() > -1
             lline1 = lStreamReader1.ReadLine()
             Dim delimit1() As String = lline1.Split(New Char() {CType("=", Char)}, 2)
-            datatbl_infile1.Rows.Add(New String() {delimit1(0), delimit1(1)})
+            datatbl_infile1.Rows.Add(New String() {delimit1(0), If(delimit1.Length > 1, delimit1(1), Nothing)})
         Loop
         ' The reader must be released before the StreamWriter below opens the same path. That
         ' writer truncates the file, so all rows must already be held in the table.
@@ -226,8 +226,8 @@ Public Class File
                 fw.WriteLine(datatbl_infile1.Rows(row).Item(0).ToString() + "=N")
             Else
                 ' Other lines are written back with their key and value untouched, keeping their
-                ' spacing.
-                fw.WriteLine(datatbl_infile1.Rows(row).Item(0).ToString() + "=" + datatbl_infile1.Rows(row).Item(1).ToString())
+                ' spacing; a line without "=" stays without one.
+                fw.WriteLine(datatbl_infile1.Rows(row).Item(0).ToString() + If(datatbl_infile1.Rows(row).IsNull(1), "", "=" + datatbl_infile1.Rows(row).Item(1).ToString()))
             End If
         Next
         fw.Close()
@@ -253,7 +253,7 @@ Public Class File
         Do While lStreamReader1.Peek() > -1
             lline1 = lStreamReader1.ReadLine()
             Dim delimit1() As String = lline1.Split(New Char() {CType("=", Char)}, 2)
-            datatbl_infile1.Rows.Add(New String() {delimit1(0), delimit1(1)})
+            datatbl_infile1.Rows.Add(New String() {delimit1(0), If(delimit1.Length > 1, delimit1(1), Nothing)})
         Loop
         lStreamReader1.Dispose()
         lStreamReader1.Close()
@@ -265,7 +265,7 @@ Public Class File
             If datatbl_infile1.Rows(row).Item(1).ToString().Trim().ToUpper() = "N" AndAlso datatbl_infile1.Rows(row).Item(0).ToString() = "ALLOWDOWNLOAD" Then
                 fw.WriteLine(datatbl_infile1.Rows(row).Item(0).ToString() + "=Y")
             Else
-                fw.WriteLine(datatbl_infile1.Rows(row).Item(0).ToString() + "=" + datatbl_infile1.Rows(row).Item(1).ToString())
+                fw.WriteLine(datatbl_infile1.Rows(row).Item(0).ToString() + If(datatbl_infile1.Rows(row).IsNull(1), "", "=" + datatbl_infile1.Rows(row).Item(1).ToString()))
             End If
         Next
         fw.Close()
@@ -287,11 +287,10 @@ Public Class File
             ' Read until can read or EOF
 
             Do While Not (lLine Is Nothing)
-                ' A line without "=" gives one element. It is harmless unless its key matches, in
-                ' which case reading element 1 throws, reading stops, and later keys stay unset.
+                ' A line without "=" gives one element and an empty key, which matches no setting.
                 Dim lElements() As String = Split(lLine, "=", 2)
 
-                Dim lSwitch As String = UCase(Trim(lElements(0)))
+                Dim lSwitch As String = If(lElements.Length = 2, UCase(Trim(lElements(0))), "")
                 If lSwitch = UCase(Trim("REMOTESERVERIP")) Then
                     lRemoteserverip = Trim(lElements(1))
                 ElseIf lSwitch = UCase(Trim("REMOTESERVERPORT")) Then

@@ -104,7 +104,7 @@ Partial Class ProxySettings
         'txt_RemoteURL
         '
         Me.txt_RemoteURL.Location = New System.Drawing.Point(107, 119)
-        Me.txt_RemoteURL.MaxLength = 28
+        Me.txt_RemoteURL.MaxLength = 255
         Me.txt_RemoteURL.Name = "txt_RemoteURL"
         Me.txt_RemoteURL.Size = New System.Drawing.Size(176, 20)
         Me.txt_RemoteURL.TabIndex = 8

@@ -39,8 +39,8 @@ Public Class ProxySettings
             Dim str() As String
             Do While reader.Peek() > -1
                 strLine = reader.ReadLine()
-                str = strLine.Split("=")
-                _dt.Rows.Add(New Object() {str(0), str(1)})
+                str = Split(strLine, "=", 2)
+                _dt.Rows.Add(New Object() {str(0), If(str.Length > 1, str(1), Nothing)})
             Loop
             reader.Dispose()
             reader.Close()
@@ -81,11 +81,12 @@ Public Class ProxySettings
         Do While reader.Peek() > -1
             strLine = reader.ReadLine()
             str = Split(strLine, "=", 2)
-            _dt.Rows.Add(New Object() {str(0), str(1)})
+            _dt.Rows.Add(New Object() {str(0), If(str.Length > 1, str(1), Nothing)})
         Loop
         reader.Dispose()
         reader.Close()
         Dim sr As TextWriter
+        Dim lProxyWritten As Boolean = False
         sr = New StreamWriter(FILE_PARAMETERS)
         For attr = 0 To _dt.Rows.Count - 1
             If _dt.Rows(attr).Item(0).ToString.Trim.ToUpper = "PROXY" Then
@@ -95,16 +96,18 @@ Public Class ProxySettings
                 sr.WriteLine("proxyPassword=" + var_PPassword)
                 sr.WriteLine("RemoteWEBAddress=" + var_RemorteURL)
                 sr.WriteLine("proxyserverAndPort" + "=" + var_PServerIP & ":" & var_PPORT)
-                sr.Close()
-                MessageBox.Show("Proxy has been created successfully. Please restart the OTD Exe.", "Information")
-                System.Diagnostics.Process.Start(Application.ExecutablePath)
-                Application.Exit()
-                Exit Sub
-            Else
-                sr.WriteLine(_dt.Rows(attr).Item(0).ToString() & "=" & _dt.Rows(attr).Item(1).ToString())
+                lProxyWritten = True
+            ElseIf Not (lProxyWritten AndAlso Array.IndexOf({"DOMAIN", "PROXYUSERNAME", "PROXYPASSWORD", "REMOTEWEBADDRESS", "PROXYSERVERANDPORT"}, _dt.Rows(attr).Item(0).ToString.Trim.ToUpper) >= 0) Then
+                ' The lines after the Proxy line are kept, but for the proxy lines that the block above replaces.
+                sr.WriteLine(_dt.Rows(attr).Item(0).ToString() & If(_dt.Rows(attr).IsNull(1), "", "=" & _dt.Rows(attr).Item(1).ToString()))
             End If
         Next
         sr.Close()
+        If lProxyWritten Then
+            MessageBox.Show("Proxy has been created successfully. Please restart the OTD Exe.", "Information")
+            System.Diagnostics.Process.Start(Application.ExecutablePath)
+            Application.Exit()
+        End If
     End Sub
 
     Public Function encrypts(ByVal mystring As Object, ByVal MyMax As Object) As String
@@ -124,7 +127,7 @@ MyError:
         On Error GoTo MyError
         Dim addchr As Integer
         Dim mychr As String
-        For x = 1 To 30
+        For x = 1 To MyMax
             mychr = Mid(mystring, x, 1)
             addchr = Asc(mychr)
             addchr = addchr - 10
@@ -140,8 +143,10 @@ MyError:
         '2. convert it to ascii
         '3. convert the number to binary representation
         Dim multiplyarea As Integer
-        For x = 1 To 7
+        temp = ""
+        For x = 1 To maxlength
             multiplyarea = 1
+            binary_string = ""
             tempascii = Asc(Mid(mystring, x, 1))
             For y = 1 To 8
                 tempbit = tempascii And multiplyarea
@@ -152,8 +157,7 @@ MyError:
                 End If
                 multiplyarea = multiplyarea * 2
             Next 'end of y loop
-            temp = binary_string
-            temp = rev(temp)
+            temp = temp & rev(binary_string)
         Next 'end of x loop
         Return temp
 
@@ -286,17 +290,11 @@ MyError:
 
     End Function
     Public Function rev(ByVal mybinary As Object)
-        For x = 1 To 8
-
-            a = Mid(mybinary, x, 1)
-            If a = 1 Then
-                a = 0
-            Else
-                a = 1
-            End If
-            temp = temp & a
+        Dim reversed As String = ""
+        For bit As Integer = 1 To 8
+            reversed = Mid(mybinary, bit, 1) & reversed
         Next
-        Return temp
+        Return reversed
     End Function
 
     'Constant key to perform the DES based encryption, you can change this key to some other

@@ -19,6 +19,11 @@ Public Class Workspace
         IO.File.WriteAllLines("Settings.ini", lLines)
     End Sub
 
+    ''' <summary>Starts a program of the build folder under Mono, in this folder.</summary>
+    Public Function Start(pProgram As String, Optional pArguments As String = "") As Process
+        Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, pProgram) & """ " & pArguments) With {.UseShellExecute = False, .WorkingDirectory = Folder})
+    End Function
+
     Public Function Read(pName As String) As String
         Return If(IO.File.Exists(pName), IO.File.ReadAllText(pName), "")
     End Function
@@ -71,6 +76,32 @@ Public Class FakeServer
 End Class
 
 Public Module Program
+    ''' <summary>
+    ''' "OTD.Tests.exe domain user password url server port", run in a folder that holds Settings.ini, pastes
+    ''' the values into the proxy dialog's fields, presses Create Proxy and answers its message. The restart that follows
+    ''' starts this program without arguments, which ends at once.
+    ''' </summary>
+    Public Sub Main(pArgs As String())
+        If pArgs.Length = 0 Then Return
+        Dim lDialog As New ProxySettings
+        lDialog.Show()
+        Dim lFields = {"txtdomainname", "txt_PUserName", "txt_PPassword", "txt_RemoteURL", "txt_PServerIP", "txt_PPort"}
+        For i = 0 To lFields.Length - 1
+            CType(lDialog.Controls.Find(lFields(i), True)(0), TextBox).Paste(pArgs(i))
+        Next
+        Dim lAnswer As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler lAnswer.Tick, Sub() Application.OpenForms.OfType(Of Form)().Where(Function(f) f IsNot lDialog).ToList().ForEach(Sub(f) f.Close())
+        CType(lDialog.Controls.Find("Button1", True)(0), Button).PerformClick()
+    End Sub
+
+    ''' <summary>A port on this machine where nothing listens.</summary>
+    Public Function ClosedPort() As Integer
+        Dim lClosed As New TcpListener(IPAddress.Loopback, 0)
+        lClosed.Start()
+        lClosed.Stop()
+        Return CType(lClosed.LocalEndpoint, IPEndPoint).Port
+    End Function
+
     ''' <summary>Shows the main form, which connects, and has the server accept its connection.</summary>
     Public Function Connected(pServer As FakeServer) As BBSIML
         Dim lForm As New BBSIML

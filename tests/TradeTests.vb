@@ -44,7 +44,7 @@ Public Class TradeTests
     End Sub
 
     <Fact>
-    Public Sub RefusedLoginShowsRedStatusAndClosesTheConnection()
+    Public Sub RefusedOrUnreadableLoginClosesTheConnection()
         Dim lServer As New FakeServer
         Dim lSpace As New Workspace("REMOTESERVERPORT=" & lServer.Port)
         Dim lForm = Connected(lServer)
@@ -53,6 +53,12 @@ Public Class TradeTests
         Assert.True(Workspace.Pump(Function() lStatus.Text = "REMOTE SERVER STATUS : INVALID LOGIN"))
         Assert.Equal(Color.Red, lStatus.ForeColor)
         Assert.Null(lServer.Reader.ReadLine())
+        ' So does a reply too short to read.
+        Dim lShort As New FakeServer
+        lSpace = New Workspace("REMOTESERVERPORT=" & lShort.Port)
+        Connected(lShort)
+        lShort.Writer.WriteLine("70")
+        Assert.Null(lShort.Reader.ReadLine())
     End Sub
 
     <Fact>
@@ -75,6 +81,7 @@ Public Class TradeTests
         lServer.Writer.WriteLine("9999SESSION ENDED12345CLS")
         Assert.True(Workspace.Pump(Function() lBroadcast.Text = "BROADCAST STATUS : SESSION ENDED"))
         Assert.True(Workspace.Pump(Function() lStatus.Text.StartsWith("REMOTE SERVER STATUS : Disconnected from Remote Machine")))
+        Assert.Null(lServer.Reader.ReadLine())
         lForm.sendData30Sec()
         Assert.Equal("REMOTE SERVER STATUS : Unable to Connect Remote Machine", lStatus.Text)
         Assert.Contains("Unable to Connect Remote Machine", lSpace.Read("ErrorFile" & Today.Day & Today.Month & Today.Year))
@@ -94,5 +101,18 @@ Public Class TradeTests
         Dim lForm As New BBSIML
         lForm.Show()
         Assert.True(Workspace.Pump(Function() lForm.Controls("lbl_RemoteStatus").Text = "REMOTE SERVER STATUS : PLEASE ENTER PROXY AND RESTART OTD"))
+    End Sub
+
+    <Fact>
+    Public Sub AProxyThatRefusesTheConnectionIsLoggedAndTheProgramRunsOn()
+        Dim lSpace As New Workspace("Proxy=Y")
+        Dim lShift As New ProxySettings
+        Dim lProxy = "127.0.0.1:" & ClosedPort()
+        IO.File.AppendAllLines("Settings.ini", {"RemoteWEBAddress=" & lShift.encrypts("http://trade.invalid/", 21), "proxyserverAndPort=" & lShift.encrypts(lProxy, lProxy.Length) & ":"})
+        Using lProgram = lSpace.Start("OTD.exe")
+            Assert.True(Workspace.Pump(Function() lSpace.Read("ErrorFile" & Today.Day & Today.Month & Today.Year).Contains("Unable to Connect Remote Machine")))
+            Assert.False(lProgram.HasExited)
+            lProgram.Kill()
+        End Using
     End Sub
 End Class
