@@ -5,7 +5,7 @@ Imports System.Text
 Public Class ProxySettings
     Dim var_PUserName, var_PPassword, var_RemorteURL, var_PServerIP, var_PPORT, var_Domain As String
     Public Const FILE_PARAMETERS As String = "Settings.ini"
-    Dim x, tempascii, y, tempbit, binary_string, temp, a
+    Dim x, tempascii, y, tempbit, binary_string, temp
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         txtdomainname.Text = ""
