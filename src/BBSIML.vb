@@ -178,54 +178,45 @@ Public Class BBSIML
         Try
             'We use the HttpWebRequest object for issuing a HTTP CONNECT-Statement to the proxy:
             Dim httpRequest As HttpWebRequest = WebRequest.Create(ProxySettings.decrypts(lFile.lRemotewebadd, Len(lFile.lRemotewebadd)))
-            Dim Domainname As String
-            Domainname = lFile.ReadParameters("proxyserverAndPort")
-            Domainname = ProxySettings.decrypts(Domainname, Len(Domainname))
-            Domainname = Domainname.Substring(0, Domainname.Length - 1)
-            Dim green = New WebProxy(Domainname)
-            httpRequest.Proxy = green
+            Dim proxyServerAndPort As String
+            proxyServerAndPort = lFile.ReadParameters("proxyserverAndPort")
+            proxyServerAndPort = ProxySettings.decrypts(proxyServerAndPort, Len(proxyServerAndPort))
+            proxyServerAndPort = proxyServerAndPort.Substring(0, proxyServerAndPort.Length - 1)
+            Dim proxy = New WebProxy(proxyServerAndPort)
+            httpRequest.Proxy = proxy
             httpRequest.Timeout = 360000
             httpRequest.ReadWriteTimeout = 360000
             httpRequest.Method = "CONNECT"
             Dim creds = New NetworkCredential(ProxySettings.decrypts(lFile.lProxyuname, Len(lFile.lProxyuname)), ProxySettings.decrypts(lFile.lProxypass, Len(lFile.lProxypass)), ProxySettings.decrypts(lFile.lDomain, Len(lFile.lDomain)))
-            green.Credentials = creds
+            proxy.Credentials = creds
             'and get the network stream
-            Dim res = httpRequest.GetResponse()
-            Dim zStream = res.GetResponseStream()
+            Dim responseStream = httpRequest.GetResponse().GetResponseStream()
 
             'we are making use of reflection to read the Socket and NetworkStream privately used by the reource stream
-            Debug.Assert(zStream IsNot Nothing)
-            Dim test0 = zStream.GetType()
+            Debug.Assert(responseStream IsNot Nothing)
             'and then we are reading out the (almost) hidden Connection Property which holds the Connection Object
-            Dim test1 = test0.GetProperty("Connection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            Dim test2 = test1.GetValue(zStream, Nothing)
+            Dim connection = responseStream.GetType().GetProperty("Connection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(responseStream, Nothing)
             'Out of the Connection Object we now need the networkStream instance
-            Dim test3 = test2.GetType()
-            Dim test4 = test3.GetProperty("NetworkStream", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            Dim test5 = test4.GetValue(test2, Nothing)
+            Dim connectionStream = connection.GetType().GetProperty("NetworkStream", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(connection, Nothing)
 
             'and out of the networkStream instance the Socket for a svelte TcpClient instance
-            Dim test6 = test5.GetType()
-            Dim test7 = test6.GetProperty("Socket", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            Dim test8 = test7.GetValue(test5, Nothing)
-            s = DirectCast(test8, System.Net.Sockets.Socket)
+            s = DirectCast(connectionStream.GetType().GetProperty("Socket", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(connectionStream, Nothing), System.Net.Sockets.Socket)
             s.ReceiveTimeout = 0
             s.SendTimeout = 0
 
-            Dim znResult As New TcpClient
-            znResult.Client = s
-            Return znResult
+            Dim client As New TcpClient
+            client.Client = s
+            Return client
         Catch ex As Net.WebException
             UpdateStatusMess(ex.Message, "Red", "U")
             If ex.Status = WebExceptionStatus.ProtocolError Then
-                Dim test As WebResponse = ex.Response
-                Using sr As New StreamReader(test.GetResponseStream)
+                Using sr As New StreamReader(ex.Response.GetResponseStream)
                     lFile.WriteInFile(lErrorFile, sr.ReadToEnd)
                 End Using
             End If
-            Dim znResult As New TcpClient
-            If s IsNot Nothing Then znResult.Client = s
-            Return znResult
+            Dim client As New TcpClient
+            If s IsNot Nothing Then client.Client = s
+            Return client
         End Try
     End Function
 
