@@ -21,8 +21,6 @@ Public Class BBSIML
     Public lPASSWORD As String
     Public lTIMESTAMP As String
     Public lALLOWDOWNLOAD As String
-    Dim lrowcountArray As String()
-    Dim lrowcount As String
     Function getMemberID() As String
         Return lMemberID
     End Function
@@ -121,12 +119,12 @@ Public Class BBSIML
     Dim lERROR As Integer = 1
     Dim lLOG As Integer = 2
 
-    Dim File1 = 0
-    Dim file2 = 0
-    Dim file4 = 0
-    Dim file5 = 0
-    Dim file6 = 0
-    Dim file3 As Integer = 0
+    Dim lSegment1BackedUp As Integer = 0
+    Dim lSegment2BackedUp As Integer = 0
+    Dim lSegment4BackedUp As Integer = 0
+    Dim lOthersBackedUp As Integer = 0
+    Dim lSegment5BackedUp As Integer = 0
+    Dim lSegment3BackedUp As Integer = 0
 
 #End Region
 #Region "Variable For Thread"
@@ -392,17 +390,17 @@ Public Class BBSIML
 
                     If lMessage.StartsWith("1") Then
                         Dim lMsg As String() = lMessage.Split(TradeSeparator)
-                        'separating file 1
-                        Dim llfile1 As String = lMsg(1).ToString
-                        FileWrite(lLOG, llfile1, 4)
+                        'the trade rows after the code
+                        Dim lTradeRows As String = lMsg(1)
+                        FileWrite(lLOG, lTradeRows, 4)
 
                     End If
 
                     If lMessage.StartsWith("2") Then
                         Dim lMsg As String() = lMessage.Split(TradeSeparator)
-                        'separating file 1
-                        Dim llfile As String = lMsg(1).ToString.Trim
-                        FileWrite(lLOG, llfile, 4)
+                        'the trade rows after the code
+                        Dim lTradeRows As String = lMsg(1).Trim
+                        FileWrite(lLOG, lTradeRows, 4)
                         lFile.fileupdate()
 
                     End If
@@ -606,25 +604,20 @@ LogErr:
             lFile.WriteInFile(lCTCLReceiveFile, lMess.ToString)
         ElseIf lFileType = 4 Then
             Dim llFile As String = ""
-            Dim llFileType As String
-            llFileType = lFile.lFileType
             'Function which write the Trade Message File to the CSV Files.
             If lFile.lAllowdownload.ToUpper = "Y" Then
-                Dim lrowcountArray As String()
+                Dim lLines As String()
                 Dim Filetrade As String()
-                Dim lrowcount As String()
-                Dim lTData As String = lMess
-                lrowcountArray = lTData.Split(vbCr)
-                Filetrade = Nothing
-                lrowcount = Nothing
-                lrowcount = lrowcountArray(0).Split(TradeRowSeparator.ToString.Trim)
-                For i As Integer = 0 To lrowcount.Length - 1
-                    Filetrade = lrowcount(i).Split(TradeSegIndSeparator.ToString.Trim)
+                Dim lRows As String()
+                lLines = lMess.Split(vbCr)
+                lRows = lLines(0).Split(TradeRowSeparator.ToString.Trim)
+                For i As Integer = 0 To lRows.Length - 1
+                    Filetrade = lRows(i).Split(TradeSegIndSeparator.ToString.Trim)
                     If Filetrade(1) = "1" Then
                         llFile = lFile.lEq & "_" & lTradeMessageFile
                         llFile = llFile.Replace("TM", "")
                         llFile = llFile.Replace("CM", "")
-                        If File1 = 0 Then
+                        If lSegment1BackedUp = 0 Then
                             'Retun Exisits True if the file exists.
                             If lFile.lFilepath <> "" And System.IO.File.Exists(lFile.lFilepath & llFile) Then
                                 System.IO.File.Copy(lFile.lFilepath & llFile, lFile.lFilepath & llFile & "_Backup_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString)
@@ -636,11 +629,11 @@ LogErr:
                                 End If
                             End If
 
-                            File1 = 1
+                            lSegment1BackedUp = 1
                         End If
                     ElseIf Filetrade(1) = "2" Then
                         llFile = lFile.lEqd & "_" & lTradeMessageFile
-                        If file2 = 0 Then
+                        If lSegment2BackedUp = 0 Then
                             If lFile.lFilepath <> "" And System.IO.File.Exists(lFile.lFilepath & llFile) Then
                                 System.IO.File.Copy(lFile.lFilepath & llFile, lFile.lFilepath & llFile & "_Backup_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString)
                                 System.IO.File.Delete(lFile.lFilepath & llFile)
@@ -651,11 +644,11 @@ LogErr:
                                 End If
                             End If
 
-                            file2 = 1
+                            lSegment2BackedUp = 1
                         End If
                     ElseIf Filetrade(1) = "3" Then
                         llFile = lFile.lBfx & "_" & lTradeMessageFile
-                        If file3 = 0 Then
+                        If lSegment3BackedUp = 0 Then
                             If lFile.lFilepath <> "" And System.IO.File.Exists(lFile.lFilepath & llFile) Then
                                 System.IO.File.Copy(lFile.lFilepath & llFile, lFile.lFilepath & llFile & "_Backup_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString)
                                 System.IO.File.Delete(lFile.lFilepath & llFile)
@@ -666,11 +659,11 @@ LogErr:
                                 End If
                             End If
 
-                            file3 = 1
+                            lSegment3BackedUp = 1
                         End If
                     ElseIf Filetrade(1) = "4" Then
                         llFile = lFile.lSlb & "_" & lTradeMessageFile
-                        If file4 = 0 Then
+                        If lSegment4BackedUp = 0 Then
                             If lFile.lFilepath <> "" And System.IO.File.Exists(lFile.lFilepath & llFile) Then
                                 System.IO.File.Copy(lFile.lFilepath & llFile, lFile.lFilepath & llFile & "_Backup_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString)
                                 System.IO.File.Delete(lFile.lFilepath & llFile)
@@ -681,13 +674,13 @@ LogErr:
                                 End If
                             End If
 
-                            file4 = 1
+                            lSegment4BackedUp = 1
                         End If
                     ElseIf Filetrade(1) = "5" Then
                         llFile = lFile.ldb & "_" & lTradeMessageFile
                         llFile = llFile.Replace("TM", "")
                         llFile = llFile.Replace("CM", "")
-                        If file6 = 0 Then
+                        If lSegment5BackedUp = 0 Then
                             If lFile.lFilepath <> "" And System.IO.File.Exists(lFile.lFilepath & llFile) Then
                                 System.IO.File.Copy(lFile.lFilepath & llFile, lFile.lFilepath & llFile & "_Backup_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString)
                                 System.IO.File.Delete(lFile.lFilepath & llFile)
@@ -698,7 +691,7 @@ LogErr:
                                 End If
                             End If
 
-                            file6 = 1
+                            lSegment5BackedUp = 1
                         End If
                     Else
                         If lFile.lMembertype = "TM" Then
@@ -707,7 +700,7 @@ LogErr:
                             llFile = "ITRCM_" & lFile.lMemberid & "_" & Me.fnDate(Date.Today) & ".csv"
 
                         End If
-                        If file5 = 0 Then
+                        If lOthersBackedUp = 0 Then
                             If lFile.lFilepath <> "" And System.IO.File.Exists(lFile.lFilepath & llFile) Then
                                 System.IO.File.Copy(lFile.lFilepath & llFile, lFile.lFilepath & llFile & "_Backup_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString)
                                 System.IO.File.Delete(lFile.lFilepath & llFile)
@@ -718,7 +711,7 @@ LogErr:
                                 End If
                             End If
 
-                            file5 = 1
+                            lOthersBackedUp = 1
                         End If
                     End If
                     Try
@@ -733,16 +726,13 @@ LogErr:
 
                 Next
             Else
-                Dim lrowcountArray As String()
+                Dim lLines As String()
                 Dim Filetrade As String()
-                Dim lrowcount As String()
-                Dim lTData As String = lMess
-                lrowcountArray = lTData.Split(vbCr)
-                Filetrade = Nothing
-                lrowcount = Nothing
-                lrowcount = lrowcountArray(0).Split(TradeRowSeparator.ToString.Trim)
-                For i As Integer = 0 To lrowcount.Length - 1
-                    Filetrade = lrowcount(i).Split(TradeSegIndSeparator.ToString.Trim)
+                Dim lRows As String()
+                lLines = lMess.Split(vbCr)
+                lRows = lLines(0).Split(TradeRowSeparator.ToString.Trim)
+                For i As Integer = 0 To lRows.Length - 1
+                    Filetrade = lRows(i).Split(TradeSegIndSeparator.ToString.Trim)
                     If Filetrade(1) = "1" Then
                         llFile = lFile.lEq & "_" & lTradeMessageFile
                         llFile = llFile.Replace("TM", "")
