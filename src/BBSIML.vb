@@ -135,7 +135,7 @@ Public Class BBSIML
 #End Region
 
 #Region "Remote Part Connection"
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub BBSIML_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MesaageLogToolStripMenuItem.Checked = True
         lbl_RemoteStatus.Visible = False
         NotifyIcon1.Visible = False
@@ -260,7 +260,7 @@ Public Class BBSIML
                 Dim t As New Thread(AddressOf getData)
                 t.Start()
 
-                ProcessReceiveMessageFormRemote()
+                ProcessReceiveMessageFromRemote()
             Else
                 UpdateStatusMess("Unable to Connect Remote Machine", "2", "U")
                 FileWrite(lERROR, "Unable to Connect Remote Machine", 0)
@@ -283,7 +283,7 @@ Public Class BBSIML
         End Try
 
     End Sub
-    Private Sub ProcessReceiveMessageFormRemote()
+    Private Sub ProcessReceiveMessageFromRemote()
         Dim pMessage As String = ""
         While lStopRemote
             Try
@@ -843,7 +843,7 @@ LogErr:
 
     End Sub
 
-    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub BBSIML_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Try
             If Me.WindowState = FormWindowState.Minimized Then
                 Me.WindowState = FormWindowState.Minimized
@@ -900,7 +900,7 @@ LogErr:
 
         End Try
     End Sub
-    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TMR_SENDMSGTOSERVER.Tick
+    Private Sub TMR_SENDMSGTOSERVER_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TMR_SENDMSGTOSERVER.Tick
         sendData30Sec()
     End Sub
 
