@@ -320,7 +320,7 @@ Public Class BBSIML
                 ' After StopAllActivity (a CLS broadcast) closed the connection, the loop ends as its condition says
                 If Not lStopRemote Then Exit While
                 Try
-                    StopAllActivity(44, ex.ToString)
+                    StopAllActivity("44", ex.ToString)
                     Do While count <= 15
                         count += 1
                         If count <= 15 Then
@@ -355,7 +355,7 @@ Public Class BBSIML
             SyncLock gMessageList
                 gMessageList.Clear()
             End SyncLock
-            FileWrite(lERROR, pErrorStage & pExMessage.ToString, 0)
+            FileWrite(lERROR, pErrorStage & pExMessage, 0)
             If lTCPClientRemote IsNot Nothing AndAlso lTCPClientRemote.Connected Then
                 lTCPClientRemote.Close()
             End If
@@ -406,7 +406,7 @@ Public Class BBSIML
                     End If
 
                     If lMessage.StartsWith("700") Then '700 Status Message For MDMS Functions & INDEX & CTCL FUNCTIONS
-                        Dim lAlert As String = Trim(lMessage.Substring(4, 250)).ToString()
+                        Dim lAlert As String = Trim(lMessage.Substring(4, 250))
                         UpdateStatusMess(lAlert, "1", "U")
                         FileWrite(lLOG, lMessage, 3)
                     End If
@@ -532,7 +532,7 @@ Public Class BBSIML
             End If
 
             FileWrite(lLOG, lClientMessage.ToString, 2)
-            Dim lMessage As String = lRemoteReadStream.ReadLine.ToString()
+            Dim lMessage As String = lRemoteReadStream.ReadLine
             FileWrite(lLOG, lMessage, 3)
             If lMessage.Substring(0, 4) = "7000" Then
                 UpdateStatusMess(lMessage.Substring(4, lMessage.Length - 4), "1", "U")
@@ -541,7 +541,7 @@ Public Class BBSIML
                 Return False
             End If
         Catch ex As Exception
-            FileWrite(lERROR, ex.Message.ToString, 0)
+            FileWrite(lERROR, ex.Message, 0)
             Return False
         End Try
         Return True
@@ -590,7 +590,7 @@ LogErr:
     End Function
 
     Sub UPDATE_ERRORLOG(ByVal lErrorMessage As String)
-        lFile.WriteInFile(lErrorFile, lErrorMessage.ToString)
+        lFile.WriteInFile(lErrorFile, lErrorMessage)
     End Sub
 
     ''' <summary>
@@ -601,7 +601,7 @@ LogErr:
     ''' <remarks>To Update File Messages</remarks>
     Sub UPDATE_MESSLOG(ByVal lMess As String, ByVal lFileType As Integer)
         If lFileType = 1 Then
-            lFile.WriteInFile(lCTCLReceiveFile, lMess.ToString)
+            lFile.WriteInFile(lCTCLReceiveFile, lMess)
         ElseIf lFileType = 4 Then
             Dim llFile As String = ""
             'Function which write the Trade Message File to the CSV Files.
@@ -610,9 +610,9 @@ LogErr:
                 Dim Filetrade As String()
                 Dim lRows As String()
                 lLines = lMess.Split(vbCr)
-                lRows = lLines(0).Split(TradeRowSeparator.ToString.Trim)
+                lRows = lLines(0).Split(TradeRowSeparator.Trim)
                 For i As Integer = 0 To lRows.Length - 1
-                    Filetrade = lRows(i).Split(TradeSegIndSeparator.ToString.Trim)
+                    Filetrade = lRows(i).Split(TradeSegIndSeparator.Trim)
                     If Filetrade(1) = "1" Then
                         llFile = lFile.lEq & "_" & lTradeMessageFile
                         llFile = llFile.Replace("TM", "")
@@ -730,9 +730,9 @@ LogErr:
                 Dim Filetrade As String()
                 Dim lRows As String()
                 lLines = lMess.Split(vbCr)
-                lRows = lLines(0).Split(TradeRowSeparator.ToString.Trim)
+                lRows = lLines(0).Split(TradeRowSeparator.Trim)
                 For i As Integer = 0 To lRows.Length - 1
-                    Filetrade = lRows(i).Split(TradeSegIndSeparator.ToString.Trim)
+                    Filetrade = lRows(i).Split(TradeSegIndSeparator.Trim)
                     If Filetrade(1) = "1" Then
                         llFile = lFile.lEq & "_" & lTradeMessageFile
                         llFile = llFile.Replace("TM", "")
@@ -758,12 +758,12 @@ LogErr:
 
                     Try
                         If lFile.lFilepath <> "" Then
-                            lFile.WriteFile(lFile.lFilepath & llFile, Filetrade(0).Replace(TradeDataSeparator.ToString.Trim, ControlChars.CrLf))
+                            lFile.WriteFile(lFile.lFilepath & llFile, Filetrade(0).Replace(TradeDataSeparator.Trim, ControlChars.CrLf))
                         Else
-                            lFile.WriteFile(llFile, Filetrade(0).Replace(TradeDataSeparator.ToString.Trim, ControlChars.CrLf))
+                            lFile.WriteFile(llFile, Filetrade(0).Replace(TradeDataSeparator.Trim, ControlChars.CrLf))
                         End If
                     Catch ex As Exception
-                        lFile.WriteFile(llFile, Filetrade(0).Replace(TradeDataSeparator.ToString.Trim, ControlChars.CrLf))
+                        lFile.WriteFile(llFile, Filetrade(0).Replace(TradeDataSeparator.Trim, ControlChars.CrLf))
                     End Try
 
                 Next
@@ -858,7 +858,7 @@ LogErr:
 
     Private Sub ErrorLogToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim lMessage As String
-        lMessage = "6001" & getLoginID().ToString.PadRight(15, " ") & getMemberID().ToString.PadRight(10, " ") & getPASSWORD().ToString.PadRight(8, " ") & getBBSID().ToString.PadRight(10, " ")
+        lMessage = "6001" & getLoginID().PadRight(15, " ") & getMemberID().PadRight(10, " ") & getPASSWORD().PadRight(8, " ") & getBBSID().PadRight(10, " ")
         ProcessSendMessageForRemote(lMessage)
     End Sub
 #End Region
@@ -869,15 +869,11 @@ LogErr:
         Try
             lFile.WriteInFile(lLogFile, "EXE CLOSED AT " & Date.Now.ToString & vbCrLf)
             Dim lMessage As String
-            lMessage = "6001" & getLoginID().ToString.PadRight(15, " ") & getMemberID().ToString.PadRight(10, " ") & getPASSWORD().ToString.PadRight(8, " ") & getBBSID().ToString.PadRight(10, " ")
+            lMessage = "6001" & getLoginID().PadRight(15, " ") & getMemberID().PadRight(10, " ") & getPASSWORD().PadRight(8, " ") & getBBSID().PadRight(10, " ")
             ProcessSendMessageForRemote(lMessage)
-            Dim lProc As Process
-            lProc = Process.GetCurrentProcess()
-            lProc.Kill()
+            Process.GetCurrentProcess().Kill()
         Catch ex As Exception
-            Dim lProc As Process
-            lProc = Process.GetCurrentProcess()
-            lProc.Kill()
+            Process.GetCurrentProcess().Kill()
         End Try
 
     End Sub
@@ -909,7 +905,7 @@ LogErr:
 #Region "DeleteLOG"
 
     Private Sub MesaageLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MesaageLogToolStripMenuItem.Click
-        If System.IO.File.Exists(lErrorFile) = True Then
+        If System.IO.File.Exists(lErrorFile) Then
             System.Diagnostics.Process.Start(lErrorFile)
         Else
             MsgBox("No Error Log in Created On " & Date.Today.Day.ToString & "-" & Date.Today.Month.ToString & "-" & Date.Today.Year.ToString)
@@ -923,15 +919,11 @@ LogErr:
 
         Try
             Dim lMessage As String
-            lMessage = "6001" & getLoginID().ToString.PadRight(15, " ") & getMemberID().ToString.PadRight(10, " ") & getPASSWORD().ToString.PadRight(8, " ") & getBBSID().ToString.PadRight(10, " ")
+            lMessage = "6001" & getLoginID().PadRight(15, " ") & getMemberID().PadRight(10, " ") & getPASSWORD().PadRight(8, " ") & getBBSID().PadRight(10, " ")
             ProcessSendMessageForRemote(lMessage)
-            Dim lProc As Process
-            lProc = Process.GetCurrentProcess()
-            lProc.Kill()
+            Process.GetCurrentProcess().Kill()
         Catch ex As Exception
-            Dim lProc As Process
-            lProc = Process.GetCurrentProcess()
-            lProc.Kill()
+            Process.GetCurrentProcess().Kill()
         End Try
 
     End Sub
@@ -939,7 +931,7 @@ LogErr:
 
 #Region "Settings.ini"
     Private Sub SettingsiniToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsiniToolStripMenuItem.Click
-        If System.IO.File.Exists(FILE_PARAMETERS) = True Then
+        If System.IO.File.Exists(FILE_PARAMETERS) Then
             System.Diagnostics.Process.Start(FILE_PARAMETERS)
         Else
             MsgBox("There is no Settings.ini Present in Folder")

@@ -175,9 +175,6 @@ Public Class File
     Public Sub WriteParameters(ByVal lReqOption As String)
 
         Dim lStreamReader As StreamReader = Nothing
-        Dim lData As New StringBuilder
-        Dim lLine As String
-        Dim lValue As String = ""
 
         Try
             lStreamReader = New StreamReader(FILE_PARAMETERS)
@@ -208,7 +205,7 @@ Public Class File
         datatbl_infile1.Columns.Add(datacol1)
         Do While lStreamReader1.Peek() > -1
             lline1 = lStreamReader1.ReadLine()
-            Dim delimit1() As String = lline1.Split(New Char() {CType("=", Char)}, 2)
+            Dim delimit1() As String = lline1.Split(New Char() {"="c}, 2)
             datatbl_infile1.Rows.Add(New String() {delimit1(0), If(delimit1.Length > 1, delimit1(1), Nothing)})
         Loop
         ' The reader must be released before the StreamWriter below opens the same path. That
@@ -252,7 +249,7 @@ Public Class File
         datatbl_infile1.Columns.Add(datacol1)
         Do While lStreamReader1.Peek() > -1
             lline1 = lStreamReader1.ReadLine()
-            Dim delimit1() As String = lline1.Split(New Char() {CType("=", Char)}, 2)
+            Dim delimit1() As String = lline1.Split(New Char() {"="c}, 2)
             datatbl_infile1.Rows.Add(New String() {delimit1(0), If(delimit1.Length > 1, delimit1(1), Nothing)})
         Loop
         lStreamReader1.Dispose()
