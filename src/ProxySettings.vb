@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports System.Security.Cryptography
 Imports System.Text
 Public Class ProxySettings
-    Dim var_PUserName, var_PPassword, var_RemorteURL, var_PServerIP, var_PPORT, var_Domain As String
+    Dim var_PUserName, var_PPassword, var_RemoteURL, var_PServerIP, var_PPORT, var_Domain As String
     Public Const FILE_PARAMETERS As String = "Settings.ini"
     Dim x, tempascii, y, tempbit, binary_string, temp
 
@@ -21,7 +21,7 @@ Public Class ProxySettings
         var_Domain = encrypts(txtdomainname.Text, txtdomainname.Text.Length)
         var_PUserName = encrypts(txt_PUserName.Text, txt_PUserName.Text.Length)
         var_PPassword = encrypts(txt_PPassword.Text, txt_PPassword.Text.Length)
-        var_RemorteURL = encrypts(txt_RemoteURL.Text, txt_RemoteURL.Text.Length)
+        var_RemoteURL = encrypts(txt_RemoteURL.Text, txt_RemoteURL.Text.Length)
 
         var_PServerIP = encrypts(txt_PServerIP.Text & ":" & txt_PPort.Text, txt_PServerIP.Text.Length + txt_PPort.Text.Length + 1)
 
@@ -56,7 +56,7 @@ Public Class ProxySettings
                     sr.WriteLine("Domain=" + var_Domain)
                     sr.WriteLine("ProxyUserName=" + var_PUserName)
                     sr.WriteLine("proxyPassword=" + var_PPassword)
-                    sr.WriteLine("RemoteWEBAddress=" + var_RemorteURL)
+                    sr.WriteLine("RemoteWEBAddress=" + var_RemoteURL)
                     sr.WriteLine("proxyserverAndPort" + "=" + var_PServerIP & ":" & var_PPORT)
                 End If
             Next
@@ -94,7 +94,7 @@ Public Class ProxySettings
                 sr.WriteLine("Domain=" + var_Domain)
                 sr.WriteLine("ProxyUserName=" + var_PUserName)
                 sr.WriteLine("proxyPassword=" + var_PPassword)
-                sr.WriteLine("RemoteWEBAddress=" + var_RemorteURL)
+                sr.WriteLine("RemoteWEBAddress=" + var_RemoteURL)
                 sr.WriteLine("proxyserverAndPort" + "=" + var_PServerIP & ":" & var_PPORT)
                 lProxyWritten = True
             ElseIf Not (lProxyWritten AndAlso Array.IndexOf({"DOMAIN", "PROXYUSERNAME", "PROXYPASSWORD", "REMOTEWEBADDRESS", "PROXYSERVERANDPORT"}, _dt.Rows(attr).Item(0).ToString.Trim.ToUpper) >= 0) Then
@@ -221,7 +221,7 @@ MyError:
     End Function
     Public Function stringtohex(ByVal mystring As Object, ByVal maxlength As Object) As String
         Dim tempstring As String
-        Dim mystring2, selection, test As Integer
+        Dim mystring2, selection, digit As Integer
         Dim multiplyarea As Integer
         Dim hexstring As String
         Dim thehex(6) As String
@@ -236,11 +236,11 @@ MyError:
             mystring2 = Asc(Mid(mystring, x, 1))
             For y = 1 To 2
                 selection = mystring2 And multiplyarea
-                test = 15 * selection / multiplyarea
-                If test >= 10 Then
-                    tempstring = thehex(test - 10) & tempstring
+                digit = 15 * selection / multiplyarea
+                If digit >= 10 Then
+                    tempstring = thehex(digit - 10) & tempstring
                 Else
-                    tempstring = test & tempstring
+                    tempstring = digit & tempstring
                 End If
                 multiplyarea = multiplyarea * 16
             Next
@@ -251,7 +251,7 @@ MyError:
     End Function
     Public Function hextostring(ByVal mystring As Object, ByVal maxlength As Object) As String
         Dim new_string, get2bit, letter As String
-        Dim total, multiply, test As Integer
+        Dim total, multiply, digit As Integer
         total = 0
         multiply = 16
         For x = 1 To Len(mystring) Step 2
@@ -259,21 +259,21 @@ MyError:
             For y = 1 To 2
                 letter = Mid(get2bit, y, 1)
                 If letter = "A" Then
-                    test = 10
+                    digit = 10
                 ElseIf letter = "B" Then
-                    test = 11
+                    digit = 11
                 ElseIf letter = "C" Then
-                    test = 12
+                    digit = 12
                 ElseIf letter = "D" Then
-                    test = 13
+                    digit = 13
                 ElseIf letter = "E" Then
-                    test = 14
+                    digit = 14
                 ElseIf letter = "F" Then
-                    test = 15
+                    digit = 15
                 Else
-                    test = Val(Mid(get2bit, y, 1))
+                    digit = Val(Mid(get2bit, y, 1))
                 End If
-                total = total + (test * multiply)
+                total = total + (digit * multiply)
                 multiply = multiply / 16
             Next
             multiply = 16
