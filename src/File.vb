@@ -311,8 +311,8 @@ Public Class File
                 ElseIf lSwitch = UCase(Trim("MEMBERTYPE")) Then
                     lMembertype = Trim(lElements(1))
                 ElseIf lSwitch = UCase(Trim("1")) Then
-                    ' The numeric keys "1" to "5" and "0" hold the category flags assigned in this
-                    ' chain.
+                    ' The numeric keys "1" to "5" and "0" hold the prefixes of the segments' CSV
+                    ' files.
                     lEq = Trim(lElements(1))
                 ElseIf lSwitch = UCase(Trim("2")) Then
                     lEqd = Trim(lElements(1))
